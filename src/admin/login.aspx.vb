@@ -1,0 +1,33 @@
+' The sign-in page: checks the user against Users, remembers the user when asked and returns
+' to the URL saved before the sign-in (Agentslist.aspx when there is none).
+Partial Class login
+    Inherits AspNetMaker9_Travel_System_Centralized
+
+    Protected FailureMessage As String = ""
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        Language = New cLanguage(Nothing)
+        Conn = New cConnection
+        Security = New cAdvancedSecurity(Nothing)
+        ew_Header(False)
+        If Request.HttpMethod <> "POST" Then Exit Sub
+        Dim sUserName As String = ew_Post("username").Trim()
+        Dim sPassword As String = ew_Post("password")
+        If sUserName = "" Then
+            FailureMessage = Language.Phrase("EnterUid")
+        ElseIf sPassword = "" Then
+            FailureMessage = Language.Phrase("EnterPwd")
+        ElseIf Security.ValidateUser(sUserName, sPassword) Then
+            If ew_Post("rememberme") <> "" Then Security.SetAutoLogin(365)
+            Dim sLastUrl As String = Security.LastUrl
+            Conn.Dispose()
+            Response.Redirect(If(sLastUrl <> "", sLastUrl, "Agentslist.aspx"))
+        Else
+            FailureMessage = Language.Phrase("InvalidUidPwd")
+        End If
+    End Sub
+
+    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Conn IsNot Nothing Then Conn.Dispose()
+    End Sub
+End Class
