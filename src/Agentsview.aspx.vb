@@ -756,7 +756,7 @@ Partial Public Class Agentsview
                 ' The link is built only when the value is not DBNull. ViewValue is used when
                 ' non-empty, otherwise CurrentValue.
                 If Not IsDBNull(Agents.zEmail.CurrentValue) Then
-                    Agents.zEmail.HrefValue = IIf(ew_NotEmpty(Agents.zEmail.ViewValue), Convert.ToString(Agents.zEmail.ViewValue), Convert.ToString(Agents.zEmail.CurrentValue)) ' Add prefix/suffix
+                    Agents.zEmail.HrefValue = "mailto:" & IIf(ew_NotEmpty(Agents.zEmail.ViewValue), Convert.ToString(Agents.zEmail.ViewValue), Convert.ToString(Agents.zEmail.CurrentValue)) ' Add prefix
                     Agents.zEmail.LinkAttrs("target") = "_blank" ' Add target
                     ' During an export the link is made into a full URL, so it still works outside
                     ' this site.
