@@ -11,12 +11,6 @@ Public Class AgentsTests
         Me.Site = site
     End Sub
 
-    Private Function SignedIn(user As String) As Net.Http.HttpClient
-        Dim c = Site.NewClient()
-        SiteFixture.Fetch(c, "admin/login.aspx", "username", user, "password", user)
-        Return c
-    End Function
-
     Private Shared Function Page(c As Net.Http.HttpClient, url As String) As String
         Return SiteFixture.Text(SiteFixture.Fetch(c, url))
     End Function
@@ -58,7 +52,7 @@ Public Class AgentsTests
 
     <Fact>
     Public Sub UserWithoutTheListRightGoesToSignIn()
-        Using c = SignedIn("staff")
+        Using c = Site.SignedIn("staff")
             Dim r = SiteFixture.Fetch(c, "admin/Agentslist.aspx")
             Assert.Equal(HttpStatusCode.Redirect, r.StatusCode)
             Assert.EndsWith("/admin/login.aspx", r.Headers.Location.ToString())
@@ -67,7 +61,7 @@ Public Class AgentsTests
 
     <Fact>
     Public Sub ListAgentsPagesSortsAndPrints()
-        Using c = SignedIn("admin")
+        Using c = Site.SignedIn("admin")
             Dim html = Page(c, "admin/Agentslist.aspx")
             Assert.Equal(Enumerable.Range(1, 20).ToArray(), RowIds(html))
             Assert.Contains("Records&nbsp;1&nbsp;to&nbsp;20&nbsp;of&nbsp;25", html)
@@ -100,7 +94,7 @@ Public Class AgentsTests
 
     <Fact>
     Public Sub ViewAgentShowsFieldsLookupsAndLinks()
-        Using c = SignedIn("admin")
+        Using c = Site.SignedIn("admin")
             Dim html = Page(c, "admin/Agentsview.aspx?AgentID=1")
             For Each v In {"Nile Star Travel", "Egypt", "+20 2 444 2001", "+20 2 555 1001", "1601", "booking@nilestartravel.example", "Nile Star Travel Bookings", "Administrator", "Staff Member", "2023/02/02 09:01:00", "2024/02/03 10:01:00"}
                 Assert.Contains(v, html)

@@ -8,17 +8,11 @@ Public Class ApplicationdeleteTests
         Me.Site = site
     End Sub
 
-    Private Function SignedIn() As Net.Http.HttpClient
-        Dim c = Site.NewClient()
-        SiteFixture.Fetch(c, "admin/login.aspx", "username", "admin", "password", "admin")
-        Return c
-    End Function
-
     <Fact>
     Public Sub DeletesTheChosenApplications()
         ' rows of its own, so that the sample rows stay for the other pages' tests
         Site.Query("INSERT INTO [Application] ([ApplicationID], [ApplicationName], [Show_About], [ViewsAR]) VALUES (901, 'Del One', 1, 7), (902, 'Del Two', 0, 8)")
-        Using c = SignedIn()
+        Using c = Site.SignedIn("admin")
             Dim page = SiteFixture.Text(SiteFixture.Fetch(c, "admin/Applicationdelete.aspx?key_m=901&key_m=902"))
             Assert.Contains("Del One", page)
             Assert.Contains("Del Two", page)
@@ -33,7 +27,7 @@ Public Class ApplicationdeleteTests
 
     <Fact>
     Public Sub NoValidKeyGoesBackToTheList()
-        Using c = SignedIn()
+        Using c = Site.SignedIn("admin")
             For Each q In {"", "?ApplicationID=abc", "?ApplicationID=99999"}
                 Dim r = SiteFixture.Fetch(c, "admin/Applicationdelete.aspx" & q)
                 Assert.Equal(302, CInt(r.StatusCode))

@@ -10,12 +10,6 @@ Public Class CompanyBranchDictionaryeditTests
         Me.Site = site
     End Sub
 
-    Private Function SignedIn() As HttpClient
-        Dim c = Site.NewClient()
-        SiteFixture.Fetch(c, "admin/login.aspx", "username", "admin", "password", "admin")
-        Return c
-    End Function
-
     Private Function Post(c As HttpClient, id As String, lang As String, name As String, address As String) As HttpResponseMessage
         Return SiteFixture.Fetch(c, Page, "t", "CompanyBranchDictionary", "a_edit", "U", "x_DictionaryID", id, "x_BranchID", "2",
                                  "x_LanguageID", lang, "x_zName", name, "x_Address", address)
@@ -23,7 +17,7 @@ Public Class CompanyBranchDictionaryeditTests
 
     <Fact>
     Public Sub EditAndSave()
-        Using c = SignedIn()
+        Using c = Site.SignedIn("admin")
             Dim html = SiteFixture.Text(SiteFixture.Fetch(c, Page & "?DictionaryID=3"))
             Assert.Contains("<option value=""2"" selected=""selected"">", html)
             Assert.Contains(">Dubai Branch</textarea>", html)
@@ -41,7 +35,7 @@ Public Class CompanyBranchDictionaryeditTests
 
     <Fact>
     Public Sub RequiredFieldMissingSavesNothing()
-        Using c = SignedIn()
+        Using c = Site.SignedIn("admin")
             Dim r = Post(c, "1", "2", "Kept & more", "")
             Assert.Equal(200, CInt(r.StatusCode))
             Dim html = SiteFixture.Text(r)
@@ -54,7 +48,7 @@ Public Class CompanyBranchDictionaryeditTests
 
     <Fact>
     Public Sub UnknownKeyReturnsWithNoRecordMessage()
-        Using c = SignedIn()
+        Using c = Site.SignedIn("admin")
             Dim r = SiteFixture.Fetch(c, Page & "?DictionaryID=999")
             Assert.Equal(302, CInt(r.StatusCode))
             Assert.EndsWith("CompanyBranchDictionarylist.aspx", r.Headers.Location.ToString())

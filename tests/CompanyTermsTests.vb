@@ -12,12 +12,6 @@ Public Class CompanyTermsTests
         Me.Site = site
     End Sub
 
-    Private Function SignedIn(user As String) As HttpClient
-        Dim c = Site.NewClient()
-        SiteFixture.Fetch(c, "admin/login.aspx", "username", user, "password", user)
-        Return c
-    End Function
-
     ' Terms of this test's own (company 2, application 3) with an Arabic and an English row
     Private Sub AddTerms(id As Integer)
         Site.Query("INSERT INTO [CompanyTerms] VALUES (@p0, 2, 'Terms ' || @p0, '3')", id)
@@ -36,7 +30,7 @@ Public Class CompanyTermsTests
 
     <Fact>
     Public Sub ListShowsRowsAndSecondPage()
-        Using c = SignedIn("admin")
+        Using c = Site.SignedIn("admin")
             Dim html = SiteFixture.Text(SiteFixture.Fetch(c, List))
             Assert.Contains("<div>Travel Group Holding</div>", html)
             Assert.Contains("<div>General Terms</div>", html)
@@ -54,7 +48,7 @@ Public Class CompanyTermsTests
     <Fact>
     Public Sub WithoutRightGoesToSignIn()
         Site.Query("INSERT INTO [Users] ([UserID], [UserName], [Password], [FullName], [UserLevelID]) VALUES (90, 'guest', 'guest', 'Guest', 2)")
-        Using c = SignedIn("guest"), s = SignedIn("staff")
+        Using c = Site.SignedIn("guest"), s = Site.SignedIn("staff")
             Assert.EndsWith("login.aspx", SiteFixture.Fetch(c, List).Headers.Location.ToString())
             Assert.Contains("<div>General Terms</div>", SiteFixture.Text(SiteFixture.Fetch(s, List)))
             Assert.EndsWith("login.aspx", SiteFixture.Fetch(s, Edit & "1").Headers.Location.ToString())
@@ -64,7 +58,7 @@ Public Class CompanyTermsTests
     <Fact>
     Public Sub EditWithoutGrid()
         AddTerms(41)
-        Using c = SignedIn("admin")
+        Using c = Site.SignedIn("admin")
             Dim html = SiteFixture.Text(SiteFixture.Fetch(c, Edit & "41"))
             Assert.Contains("<option value=""2"" selected=""selected"">", html)
             Assert.Contains("value=""3"" checked=""checked"" />Tours App", html)
@@ -81,7 +75,7 @@ Public Class CompanyTermsTests
     <Fact>
     Public Sub EditWithGrid()
         AddTerms(42)
-        Using c = SignedIn("admin")
+        Using c = Site.SignedIn("admin")
             Dim html = SiteFixture.Text(SiteFixture.Fetch(c, Edit & "42" & Grid))
             Assert.Contains("<div>Arabic</div>", html)
             Assert.Contains("name=""x2_Terms"" id=""x2_Terms"" cols=""35"" rows=""4"">EN</textarea>", html)
@@ -95,7 +89,7 @@ Public Class CompanyTermsTests
     <Fact>
     Public Sub FailedCheckShowsPostedValuesAndSavesNothing()
         AddTerms(43)
-        Using c = SignedIn("admin")
+        Using c = Site.SignedIn("admin")
             Dim r = Post(c, Edit & "43" & Grid, 43, "")
             Assert.Equal(200, CInt(r.StatusCode))
             Dim html = SiteFixture.Text(r)

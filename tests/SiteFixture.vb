@@ -9,15 +9,16 @@ Imports Xunit
 Public Class SiteFixture
     Implements IDisposable
 
+    Public ReadOnly Root As String ' the repository: run.sh and src/
     Public ReadOnly BaseUrl As String
     Public ReadOnly DbFile As String
     Private ReadOnly Scratch As String
     Private ReadOnly Run As Process
 
     Public Sub New()
-        Dim root = AppContext.BaseDirectory
-        While Not File.Exists(Path.Combine(root, "run.sh"))
-            root = Path.GetDirectoryName(root.TrimEnd("/"c))
+        Root = AppContext.BaseDirectory
+        While Not File.Exists(Path.Combine(Root, "run.sh"))
+            Root = Path.GetDirectoryName(Root.TrimEnd("/"c))
         End While
         Scratch = Directory.CreateTempSubdirectory("travel-tests-").FullName
         DbFile = Path.Combine(Scratch, "travel.db")
@@ -26,7 +27,7 @@ Public Class SiteFixture
         Dim port = CType(l.LocalEndpoint, IPEndPoint).Port
         l.Stop()
         BaseUrl = $"http://127.0.0.1:{port}/"
-        Dim psi = New ProcessStartInfo("bash", {"-c", $"exec setsid ./run.sh {port} >""$TRAVEL_SCRATCH/run.log"" 2>&1"}) With {.WorkingDirectory = root}
+        Dim psi = New ProcessStartInfo("bash", {"-c", $"exec setsid ./run.sh {port} >""$TRAVEL_SCRATCH/run.log"" 2>&1"}) With {.WorkingDirectory = Root}
         psi.Environment("TRAVEL_SCRATCH") = Scratch
         psi.Environment("TRAVEL_DB") = DbFile
         Run = Process.Start(psi)
@@ -55,6 +56,13 @@ Public Class SiteFixture
     Public Function NewClient() As HttpClient
         Dim h = New HttpClientHandler With {.CookieContainer = New CookieContainer(), .AllowAutoRedirect = False}
         Return New HttpClient(h) With {.BaseAddress = New Uri(BaseUrl), .Timeout = TimeSpan.FromSeconds(180)}
+    End Function
+
+    ''' <summary>A client signed in as user (the sample users' passwords are their names)</summary>
+    Public Function SignedIn(user As String) As HttpClient
+        Dim c = NewClient()
+        Fetch(c, "admin/login.aspx", "username", user, "password", user)
+        Return c
     End Function
 
     ''' <summary>GET the url, or POST the form given as name, value, name, value...</summary>

@@ -9,24 +9,9 @@ Public Class UploadFilesTests
         Me.Site = site
     End Sub
 
-    Private Function SignedIn(user As String) As Net.Http.HttpClient
-        Dim c = Site.NewClient()
-        SiteFixture.Fetch(c, "admin/login.aspx", "username", user, "password", user)
-        Return c
-    End Function
-
-    ' The site's upload folder (web.config UploadDestPath) beside run.sh
-    Private Shared Function UploadFolder() As String
-        Dim root = AppContext.BaseDirectory
-        While Not File.Exists(Path.Combine(root, "run.sh"))
-            root = Path.GetDirectoryName(root.TrimEnd("/"c))
-        End While
-        Return Path.Combine(root, "src", "admin", "uploads")
-    End Function
-
     <Fact>
     Public Sub ViewShowsFileLinkTitleUsersAndDates()
-        Using c = SignedIn("admin")
+        Using c = Site.SignedIn("admin")
             Dim html = SiteFixture.Text(SiteFixture.Fetch(c, "admin/UploadFilesview.aspx?UploadFileID=2"))
             Assert.Contains("<a href=""/admin/uploads/sample2.txt"">sample2.txt</a>", html)
             Assert.Contains("<div>Visa requirements</div>", html)
@@ -49,13 +34,13 @@ Public Class UploadFilesTests
     Public Sub DeleteConfirmsThenRemovesRowsAndFiles()
         ' rows and files of this test only, so the sample files stay
         Dim names = {$"t{Guid.NewGuid():N}a.txt", $"t{Guid.NewGuid():N}b.txt"}
-        Dim files = names.Select(Function(n) Path.Combine(UploadFolder(), n)).ToArray()
+        Dim files = names.Select(Function(n) Path.Combine(Site.Root, "src", "admin", "uploads", n)).ToArray()
         Try
             For i = 0 To 1
                 File.WriteAllText(files(i), "x")
                 Site.Query("INSERT INTO UploadFiles (UploadFileID, Upload, Title, UserID_Add) VALUES (@p0, @p1, @p2, 1)", 901 + i, names(i), "Del " & i)
             Next
-            Using c = SignedIn("admin")
+            Using c = Site.SignedIn("admin")
                 Dim html = SiteFixture.Text(SiteFixture.Fetch(c, "admin/UploadFilesdelete.aspx?key_m=901&key_m=902"))
                 Assert.Contains($"<a href=""/admin/uploads/{names(1)}"">{names(1)}</a>", html)
                 Assert.Contains("<div>Del 0</div>", html)
@@ -76,11 +61,11 @@ Public Class UploadFilesTests
 
     <Fact>
     Public Sub DeleteWithNoKeyReturnsToListAndNeedsTheRight()
-        Using c = SignedIn("admin")
+        Using c = Site.SignedIn("admin")
             Dim r = SiteFixture.Fetch(c, "admin/UploadFilesdelete.aspx")
             Assert.EndsWith("/admin/UploadFileslist.aspx", r.Headers.Location.ToString())
         End Using
-        Using c = SignedIn("staff")
+        Using c = Site.SignedIn("staff")
             Dim r = SiteFixture.Fetch(c, "admin/UploadFilesdelete.aspx?UploadFileID=1")
             Assert.EndsWith("/admin/login.aspx", r.Headers.Location.ToString())
         End Using

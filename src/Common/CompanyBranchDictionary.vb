@@ -20,24 +20,9 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         ' The languages as select options, after an empty "please select" one: index 0 the
         ' LanguageID, index 1 the name as HTML
         Public Function LanguageList() As ArrayList
-            Dim list As New ArrayList
-            list.Add(LookupOption("", Language.Phrase("PleaseSelect")))
-            Dim dr As System.Data.SqlClient.SqlDataReader = Conn.GetTempDataReader("SELECT [LanguageID], [LanguageName] FROM [dbo].[Language] ORDER BY [LanguageName] Asc")
-            Try
-                While dr.Read()
-                    list.Add(LookupOption(dr("LanguageID"), ew_HtmlEncode(dr("LanguageName"))))
-                End While
-            Finally
-                Conn.CloseTempDataReader()
-            End Try
+            Dim list As ArrayList = LookupList("SELECT [LanguageID], [LanguageName] FROM [dbo].[Language] ORDER BY [LanguageName] Asc")
+            list.Insert(0, LookupOption("", Language.Phrase("PleaseSelect")))
             Return list
-        End Function
-
-        Private Shared Function LookupOption(ByVal value As Object, ByVal text As String) As System.Collections.Specialized.OrderedDictionary
-            Dim od As New System.Collections.Specialized.OrderedDictionary
-            od.Add(0, value)
-            od.Add(1, text)
-            Return od
         End Function
     End Class
 End Class

@@ -41,26 +41,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
                 Conn.CloseTempDataReader()
             End Try
         End Function
-
-        Private Shared Function LookupList(ByVal sql As String) As ArrayList
-            Dim list As New ArrayList
-            Dim dr As System.Data.SqlClient.SqlDataReader = Conn.GetTempDataReader(sql)
-            Try
-                While dr.Read()
-                    list.Add(LookupOption(dr(0), ew_HtmlEncode(dr(1))))
-                End While
-            Finally
-                Conn.CloseTempDataReader()
-            End Try
-            Return list
-        End Function
-
-        Private Shared Function LookupOption(ByVal value As Object, ByVal text As String) As System.Collections.Specialized.OrderedDictionary
-            Dim od As New System.Collections.Specialized.OrderedDictionary
-            od.Add(0, value)
-            od.Add(1, text)
-            Return od
-        End Function
     End Class
 
     ' Table CompanyTermsDictionary (the text of one CompanyTerms in one language), the detail

@@ -391,6 +391,28 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             End Get
         End Property
 
+        ' --- Lookups: the rows of sql as options, index 0 the value (first column), index 1 its
+        ' text as HTML (second column) ---
+
+        Protected Shared Function LookupList(ByVal sql As String) As ArrayList
+            Dim list As New ArrayList
+            Dim dr As System.Data.SqlClient.SqlDataReader = Conn.GetTempDataReader(sql)
+            Try
+                While dr.Read()
+                    list.Add(LookupOption(dr(0), ew_HtmlEncode(dr(1))))
+                End While
+            Finally
+                Conn.CloseTempDataReader()
+            End Try
+            Return list
+        End Function
+
+        Protected Shared Function LookupOption(ByVal value As Object, ByVal text As String) As System.Collections.Specialized.OrderedDictionary
+            Dim od As New System.Collections.Specialized.OrderedDictionary
+            od.Add(0, value)
+            od.Add(1, text)
+            Return od
+        End Function
         ' --- Row attributes ---
 
         Public Sub ResetAttrs()
