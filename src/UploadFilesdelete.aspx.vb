@@ -173,21 +173,9 @@ Partial Public Class UploadFilesdelete
         ' Page main
         '
         Sub Page_Main()
-            ' The chosen keys: the posted or given key_m values, else UploadFileID
-            Dim keys As String() = If(HttpContext.Current.Request.Form.GetValues("key_m"), HttpContext.Current.Request.QueryString.GetValues("key_m"))
-            If keys Is Nothing AndAlso ew_Get("UploadFileID") <> "" Then keys = New String() {ew_Get("UploadFileID")}
-            Dim parts As New List(Of String)
-            If keys IsNot Nothing Then
-                For Each sKey As String In keys
-                    If IsNumeric(sKey) Then
-                        Conn.Params("@key_m" & parts.Count) = ew_ConvertToInt(sKey)
-                        parts.Add("[UploadFileID] = @key_m" & parts.Count)
-                        RecKeys.Add(sKey)
-                    End If
-                Next
-            End If
-            If parts.Count = 0 Then Page_Terminate("UploadFileslist.aspx") ' No valid key
-            UploadFiles.CurrentFilter = String.Join(" OR ", parts.ToArray())
+            ' The chosen keys; with no valid key back to the list
+            UploadFiles.CurrentFilter = UploadFiles.ChosenKeysFilter(RecKeys)
+            If UploadFiles.CurrentFilter = "" Then Page_Terminate("UploadFileslist.aspx")
 
             If ew_Post("a_delete") = "D" Then
                 If DeleteRows() Then
@@ -232,23 +220,17 @@ Partial Public Class UploadFilesdelete
         ' Deletes the chosen rows, then their files; False with the failure message on an error
         Function DeleteRows() As Boolean
             Dim files As New List(Of String)
-            Dim ids As New List(Of Object)
             Using rs As SqlClient.SqlDataReader = LoadRecordset()
                 While rs.Read()
-                    ids.Add(rs("UploadFileID"))
                     UploadFiles.zUpload.Upload.DbValue = rs("Upload")
                     If UploadFiles.zUpload.Upload.PhysicalFile IsNot Nothing Then files.Add(UploadFiles.zUpload.Upload.PhysicalFile)
                 End While
             End Using
-            If ids.Count = 0 Then
-                FailureMessage = Language.Phrase("NoRecord")
-                Return False
-            End If
             Try
-                For Each id As Object In ids
-                    Conn.Params("@UploadFileID") = id
-                    Conn.Execute("DELETE FROM [dbo].[UploadFiles] WHERE [UploadFileID] = @UploadFileID")
-                Next
+                If Conn.Execute("DELETE FROM [dbo].[UploadFiles] WHERE " & UploadFiles.CurrentFilter) = 0 Then
+                    FailureMessage = Language.Phrase("NoRecord")
+                    Return False
+                End If
                 For Each sFile As String In files
                     If System.IO.File.Exists(sFile) Then System.IO.File.Delete(sFile)
                 Next

@@ -216,6 +216,27 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             End Get
         End Property
 
+        ' The filter of the rows a delete page was given: the key_m values (posted, else in the
+        ' query string), else the key in the query string. The whole-number keys go to SQL as
+        ' parameters and into recKeys; "" when there is none.
+        Public Function ChosenKeysFilter(ByVal recKeys As ArrayList) As String
+            Dim req As HttpRequest = HttpContext.Current.Request
+            Dim fld As cField = Field(KeyFieldVars(0))
+            Dim keys As String() = If(req.Form.GetValues("key_m"), req.QueryString.GetValues("key_m"))
+            If keys Is Nothing AndAlso ew_Get(fld.FldName) <> "" Then keys = New String() {ew_Get(fld.FldName)}
+            Dim params As New List(Of String)
+            For Each sKey As String In If(keys, New String() {})
+                Dim iKey As Integer
+                If Integer.TryParse(sKey.Trim(), iKey) AndAlso Not recKeys.Contains(iKey.ToString()) Then
+                    recKeys.Add(iKey.ToString())
+                    Conn.Params("@key_m" & params.Count) = iKey
+                    params.Add("@key_m" & params.Count)
+                End If
+            Next
+            If params.Count = 0 Then Return ""
+            Return fld.FldExpression & " IN (" & String.Join(", ", params.ToArray()) & ")"
+        End Function
+
         ' "AgentID=5" for the current row
         Public Function KeyUrl(ByVal page As String, Optional ByVal action As String = "") As String
             Dim sUrl As String = page & "?" & action

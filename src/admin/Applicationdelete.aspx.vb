@@ -170,32 +170,9 @@ Partial Class Applicationdelete
         ' Page main
         '
         Sub Page_Main()
-            ' Keys: ApplicationID, else the key_m values (query string or form); invalid ones are
-            ' skipped, and with none left the user goes back to the list.
-            Dim arKeys() As String = Nothing
-            If ew_Get("ApplicationID") <> "" Then
-                arKeys = New String() {ew_Get("ApplicationID")}
-            ElseIf HttpContext.Current.Request.Form.GetValues("key_m") IsNot Nothing Then
-                arKeys = HttpContext.Current.Request.Form.GetValues("key_m")
-            ElseIf HttpContext.Current.Request.QueryString.GetValues("key_m") IsNot Nothing Then
-                arKeys = HttpContext.Current.Request.QueryString.GetValues("key_m")
-            End If
-            Dim arParams As New List(Of String)
-            If arKeys IsNot Nothing Then
-                For Each sKey As String In arKeys
-                    Dim iKey As Integer
-                    If Integer.TryParse(Convert.ToString(sKey).Trim(), iKey) AndAlso Not RecKeys.Contains(iKey.ToString()) Then
-                        RecKeys.Add(iKey.ToString())
-                        ' The key goes to SQL as a parameter
-                        Conn.Params("@key_m" & arParams.Count) = iKey
-                        arParams.Add("@key_m" & arParams.Count)
-                    End If
-                Next
-            End If
-            If arParams.Count = 0 Then Page_Terminate("Applicationlist.aspx") ' No key, return to list
-
-            ' The chosen rows
-            Application.CurrentFilter = Application.ApplicationID.FldExpression & " IN (" & String.Join(", ", arParams.ToArray()) & ")"
+            ' The chosen keys; with no valid key back to the list
+            Application.CurrentFilter = Application.ChosenKeysFilter(RecKeys)
+            If Application.CurrentFilter = "" Then Page_Terminate("Applicationlist.aspx")
 
             ' Delete on the post, then return with the message
             If ew_Post("a_delete") <> "" Then
