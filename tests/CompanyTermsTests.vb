@@ -93,7 +93,7 @@ Public Class CompanyTermsTests
             Dim r = Post(c, Edit & "43" & Grid, 43, "")
             Assert.Equal(200, CInt(r.StatusCode))
             Dim html = SiteFixture.Text(r)
-            Assert.Contains("<p class=""ewErrorMessage"">Please enter required field - Name_Unused<br />Please enter required field - ApplicationIDs</p>", html)
+            Assert.Contains("<p class=""ewErrorMessage"">Please enter required field - Name<br />Please enter required field - Applications</p>", html)
             Assert.Contains("<option value=""1"" selected=""selected"">", html)
             Assert.Contains(">EN &lt;new&gt;</textarea>", html)
             Assert.Equal(Of Object)("Terms 43", Site.Query("SELECT [Name_Unused] FROM [CompanyTerms] WHERE [CompanyTermsID] = 43")(0)(0))
