@@ -8,7 +8,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
 
     Public Const EW_DEBUG_ENABLED As Boolean = False
     Public Const EW_ROWTYPE_VIEW As Integer = 1
-    Public Const EW_ROWTYPE_ADD As Integer = 2
     Public Const EW_ROWTYPE_EDIT As Integer = 3
     Public Const EW_ROWTYPE_AGGREGATEINIT As Integer = 6
     Public Const EW_SESSION_PREFIX As String = "Travel_System_Centralized_"

@@ -8,7 +8,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Public FldVar As String ' Name in code (e.g. zEmail)
         Public FldName As String ' Column name (e.g. Email)
         Public CurrentValue As Object
-        Public OldValue As Object
         Public FormValue As Object
         Public EditValue As Object
         Public ViewValue As Object
