@@ -43,6 +43,13 @@ Public Class CompanyTermsTests
             Assert.DoesNotContain("General Terms", html)
             Assert.Contains("Records&nbsp;2&nbsp;to&nbsp;2&nbsp;of", html)
         End Using
+        ' a user level with the add right, not the administrator's: the rights are read while the
+        ' list's rows are open
+        Site.Query("INSERT INTO [UserLevelPermissions] VALUES (3, 'CompanyTerms', 31), (3, 'CompanyTermsDictionary', 1)")
+        Site.Query("INSERT INTO [Users] ([UserID], [UserName], [Password], [FullName], [UserLevelID]) VALUES (91, 'editor', 'editor', 'Editor', 3)")
+        Using c = Site.SignedIn("editor")
+            Assert.Contains("href=""CompanyTermsadd.aspx?showdetail=CompanyTermsDictionary""", SiteFixture.Text(SiteFixture.Fetch(c, List)))
+        End Using
     End Sub
 
     <Fact>

@@ -23,6 +23,17 @@ Public Class UploadFilesTests
             Dim print = SiteFixture.Text(SiteFixture.Fetch(c, "admin/UploadFilesview.aspx?UploadFileID=2&export=print"))
             Assert.Contains("sample2.txt</a>", print)
             Assert.DoesNotContain("Back to List", print)
+            ' a file name with a character that has a meaning in URLs still links to its file
+            Dim priceFile = Path.Combine(Site.Root, "src", "admin", "uploads", "Price list #2.txt")
+            File.WriteAllText(priceFile, "prices")
+            Try
+                Site.Query("INSERT INTO UploadFiles (UploadFileID, Upload, Title) VALUES (95, 'Price list #2.txt', 'Prices')")
+                html = SiteFixture.Text(SiteFixture.Fetch(c, "admin/UploadFilesview.aspx?UploadFileID=95"))
+                Dim href = Text.RegularExpressions.Regex.Match(html, "href=""(/admin/uploads/[^""]*)""").Groups(1).Value
+                Assert.Equal("prices", SiteFixture.Text(SiteFixture.Fetch(c, href)))
+            Finally
+                File.Delete(priceFile)
+            End Try
             ' an unknown key: back to the list, with the no-record message on the next page
             Dim r = SiteFixture.Fetch(c, "admin/UploadFilesview.aspx?UploadFileID=999")
             Assert.EndsWith("/admin/UploadFileslist.aspx", r.Headers.Location.ToString())

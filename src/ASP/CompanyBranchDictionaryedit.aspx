@@ -48,6 +48,7 @@ CompanyBranchDictionary_edit.ValidateRequired = true; // uses JavaScript validat
 <% CompanyBranchDictionary_edit.ShowMessage() %>
 <form name="fCompanyBranchDictionaryedit" id="fCompanyBranchDictionaryedit" action="<%= ew_CurrentPage() %>" method="post">
 <br>
+<input type="hidden" name="a_edit" id="a_edit" value="U" />
 <div class="ewTableResponsive">
 <table id="tbl_CompanyBranchDictionaryedit" border="0" cellspacing="0" cellpadding="4" class="ewTable">
 <% If CompanyBranchDictionary.DictionaryID.Visible Then ' DictionaryID %>

@@ -101,10 +101,15 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Public Function TablePermission(ByVal tableName As String) As Integer
             If Not IsLoggedIn() Then Return 0
             If CurrentUserLevelID = AdminLevel Then Return AllowAddBit Or AllowDeleteBit Or AllowEditBit Or AllowListBit Or AllowViewBit
-            Dim cmd As SqlCommand = Conn.GetCommand("SELECT [Permission] FROM [dbo].[UserLevelPermissions] WHERE [UserLevelID] = @UserLevelID AND [TableName] = @TableName")
-            cmd.Parameters.AddWithValue("@UserLevelID", CurrentUserLevelID)
-            cmd.Parameters.AddWithValue("@TableName", tableName)
-            Return ew_ConvertToInt(cmd.ExecuteScalar())
+            ' On a connection of its own: a page's list reader may be open on the main one
+            Conn.Params("@UserLevelID") = CurrentUserLevelID
+            Conn.Params("@TableName") = tableName
+            Try
+                Dim dr As SqlDataReader = Conn.GetTempDataReader("SELECT [Permission] FROM [dbo].[UserLevelPermissions] WHERE [UserLevelID] = @UserLevelID AND [TableName] = @TableName")
+                Return If(dr.Read(), ew_ConvertToInt(dr(0)), 0)
+            Finally
+                Conn.CloseTempDataReader()
+            End Try
         End Function
 
         Public Sub LoadCurrentUserLevel(ByVal tableName As String)

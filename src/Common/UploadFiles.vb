@@ -33,7 +33,7 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         ' The URL of the stored file
         Public ReadOnly Property Url() As String
             Get
-                Return ew_UploadPathEx(False, UploadPath) & HttpUtility.UrlPathEncode(Convert.ToString(DbValue))
+                Return ew_UploadPathEx(False, UploadPath) & Uri.EscapeDataString(Convert.ToString(DbValue))
             End Get
         End Property
     End Class
