@@ -48,11 +48,24 @@ Public Class AgentsTests
             c.DefaultRequestHeaders.Add("Cookie", cookie)
             Assert.Equal(HttpStatusCode.OK, SiteFixture.Fetch(c, "admin/Agentslist.aspx").StatusCode)
         End Using
+        ' a later sign-in without it forgets the remembered user
+        Using c = Site.NewClient()
+            c.DefaultRequestHeaders.Add("Cookie", cookie)
+            Dim r = SiteFixture.Fetch(c, "admin/login.aspx", "username", "staff", "password", "staff")
+            Dim jar = New CookieContainer(), siteUri = New Uri(Site.BaseUrl)
+            jar.SetCookies(siteUri, cookie)
+            For Each h In r.Headers.GetValues("Set-Cookie")
+                jar.SetCookies(siteUri, h)
+            Next
+            Assert.DoesNotContain("AutoLogin", jar.GetCookieHeader(siteUri))
+        End Using
     End Sub
 
     <Fact>
     Public Sub UserWithoutTheListRightGoesToSignIn()
-        Using c = Site.SignedIn("staff")
+        Using c = Site.NewClient()
+            ' with no saved URL the sign-in starts at a list that the user may see
+            Assert.Equal("/admin/CompanyTermslist.aspx", SiteFixture.Fetch(c, "admin/login.aspx", "username", "staff", "password", "staff").Headers.Location.ToString())
             Dim r = SiteFixture.Fetch(c, "admin/Agentslist.aspx")
             Assert.Equal(HttpStatusCode.Redirect, r.StatusCode)
             Assert.EndsWith("/admin/login.aspx", r.Headers.Location.ToString())

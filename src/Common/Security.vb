@@ -72,7 +72,8 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             End Using
         End Function
 
-        ' Remembers the signed-in user in a cookie that AutoLogin reads back
+        ' Remembers the signed-in user for days in a cookie that AutoLogin reads back; days below 0
+        ' remove the cookie
         Public Sub SetAutoLogin(ByVal days As Integer)
             Dim ticket As New FormsAuthenticationTicket(CurrentUserName, True, days * 24 * 60)
             Dim cookie As New HttpCookie(AutoLoginCookie, FormsAuthentication.Encrypt(ticket))

@@ -1,5 +1,6 @@
 ' The sign-in page: checks the user against Users, remembers the user when asked and returns
-' to the URL saved before the sign-in (Agentslist.aspx when there is none).
+' to the URL saved before the sign-in (when there is none, Agentslist.aspx, or
+' CompanyTermslist.aspx for a user who may not list the agents).
 Partial Class login
     Inherits AspNetMaker9_Travel_System_Centralized
 
@@ -18,8 +19,11 @@ Partial Class login
         ElseIf sPassword = "" Then
             FailureMessage = Language.Phrase("EnterPwd")
         ElseIf Security.ValidateUser(sUserName, sPassword) Then
-            If ew_Post("rememberme") <> "" Then Security.SetAutoLogin(365)
+            ' Remembered for a year when asked; else a user remembered before is forgotten
+            Security.SetAutoLogin(If(ew_Post("rememberme") <> "", 365, -1))
             Dim sLastUrl As String = Security.LastUrl
+            ' With no saved URL, a user who may not list the agents starts at the company terms
+            If sLastUrl = "" AndAlso (Security.TablePermission("Agents") And cAdvancedSecurity.AllowListBit) = 0 Then sLastUrl = "CompanyTermslist.aspx"
             Conn.Dispose()
             Response.Redirect(If(sLastUrl <> "", sLastUrl, "Agentslist.aspx"))
         Else
