@@ -440,7 +440,7 @@ Partial Public Class Agentsview
             End If
 
             ' Render row
-            Agents.RowType = 1
+            Agents.RowType = EW_ROWTYPE_VIEW
             Agents.ResetAttrs()
             RenderRow()
         End Sub
@@ -580,7 +580,7 @@ Partial Public Class Agentsview
             ' UserID_Edit
             ' Date_Edit
 
-            If (Agents.RowType = 1) Then ' View row
+            If (Agents.RowType = EW_ROWTYPE_VIEW) Then ' View row
 
                 ' AgentID
                 Agents.AgentID.ViewValue = Agents.AgentID.CurrentValue
@@ -829,7 +829,7 @@ Partial Public Class Agentsview
             End If
 
             ' Call Row Rendered event
-            If Agents.RowType <> 6 Then
+            If Agents.RowType <> EW_ROWTYPE_AGGREGATEINIT Then
                 Agents.Row_Rendered()
             End If
         End Sub

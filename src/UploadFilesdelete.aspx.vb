@@ -209,7 +209,7 @@ Partial Public Class UploadFilesdelete
         ' Render row values: the file name linked to the file, and the title
         Sub RenderRow()
             UploadFiles.Row_Rendering()
-            If UploadFiles.RowType = 1 Then
+            If UploadFiles.RowType = EW_ROWTYPE_VIEW Then
                 UploadFiles.zUpload.ViewValue = UploadFiles.zUpload.CurrentValue
                 UploadFiles.zUpload.HrefValue = If(ew_NotEmpty(UploadFiles.zUpload.Upload.DbValue), UploadFiles.zUpload.Upload.Url, "")
                 UploadFiles.Title.ViewValue = UploadFiles.Title.CurrentValue

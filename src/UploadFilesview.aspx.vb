@@ -225,7 +225,7 @@ Partial Public Class UploadFilesview
                 End If
                 Page_Terminate("UploadFileslist.aspx")
             End If
-            UploadFiles.RowType = 1
+            UploadFiles.RowType = EW_ROWTYPE_VIEW
             UploadFiles.ResetAttrs()
             RenderRow()
         End Sub
@@ -279,7 +279,7 @@ Partial Public Class UploadFilesview
             ListUrl = UploadFiles.ListUrl
             UploadFiles.Row_Rendering()
 
-            If UploadFiles.RowType = 1 Then ' View row
+            If UploadFiles.RowType = EW_ROWTYPE_VIEW Then ' View row
                 ' Upload: the file name, linked to the file in the upload folder
                 UploadFiles.zUpload.ViewValue = UploadFiles.zUpload.CurrentValue
                 If ew_NotEmpty(UploadFiles.zUpload.Upload.DbValue) Then

@@ -388,7 +388,7 @@ Public Class Agentslist
             ElseIf Not Agents.AllowAddDeleteRow AndAlso Agents_list.StopRec = 0 Then
                 Agents_list.StopRec = Agents.GridAddRowCount
             End If
-            Agents.RowType = 6
+            Agents.RowType = AspNetMaker9_Travel_System_Centralized.EW_ROWTYPE_AGGREGATEINIT
             Agents.ResetAttrs()
             Agents_list.RenderRow()
             ' RowCnt counts rows written on this page, starting from 1. RecCnt keeps counting
@@ -415,7 +415,7 @@ Public Class Agentslist
                     Else
                         Agents_list.LoadRowValues(Agents_list.Recordset)
                     End If
-                    Agents.RowType = 1
+                    Agents.RowType = AspNetMaker9_Travel_System_Centralized.EW_ROWTYPE_VIEW
                     ' These handlers pair with the data-row*class attributes on the table to
                     ' highlight or select a row on hover and click.
                     AspNetMaker9_Travel_System_Centralized.ew_SetAttr(Agents.RowAttrs, New String(,) {{"onmouseover", "ew_MouseOver(event, this);"}, {"onmouseout", "ew_MouseOut(event, this);"}, {"onclick", "ew_Click(event, this);"}})

@@ -62,7 +62,7 @@ Do While Application_delete.Recordset.Read
 
     ' Set row properties
     Application.ResetAttrs()
-    Application.RowType = 1 ' View
+    Application.RowType = EW_ROWTYPE_VIEW ' View
 
     ' Get the field contents
     Application_delete.LoadRowValues(Application_delete.Recordset) ' Load row values

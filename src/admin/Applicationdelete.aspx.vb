@@ -224,7 +224,7 @@ Partial Class Applicationdelete
         ' Render row values
         Sub RenderRow()
             Application.Row_Rendering()
-            If Application.RowType = 1 Then ' View row
+            If Application.RowType = EW_ROWTYPE_VIEW Then ' View row
                 For Each fld As cField In Application.Fields.Values
                     fld.ViewValue = fld.CurrentValue
                     fld.ViewCustomAttributes = ""

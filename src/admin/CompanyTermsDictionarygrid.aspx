@@ -17,7 +17,7 @@
 <%
 CompanyTermsDictionary_grid.RowCnt = 0
 Do While CompanyTermsDictionary_grid.NextRow()
-	CompanyTermsDictionary.RowType = 3
+	CompanyTermsDictionary.RowType = EW_ROWTYPE_EDIT
 	CompanyTermsDictionary.ResetAttrs
 	CompanyTermsDictionary_grid.RenderRow()
 	Dim sPrefix As String = "x" & CompanyTermsDictionary_grid.RowCnt

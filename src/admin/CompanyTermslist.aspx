@@ -184,7 +184,7 @@ ElseIf Not CompanyTerms.AllowAddDeleteRow AndAlso CompanyTerms_list.StopRec = 0 
 End If
 
 ' Initialize aggregate
-CompanyTerms.RowType = 6
+CompanyTerms.RowType = EW_ROWTYPE_AGGREGATEINIT
 CompanyTerms.ResetAttrs
 CompanyTerms_list.RenderRow()
 CompanyTerms_list.RowCnt = 0
@@ -205,7 +205,7 @@ Do While CompanyTerms_list.RecCnt < CompanyTerms_list.StopRec
 		Else
 			CompanyTerms_list.LoadRowValues(CompanyTerms_list.Recordset) ' Load row values
 		End If
-		CompanyTerms.RowType = 1
+		CompanyTerms.RowType = EW_ROWTYPE_VIEW
         ew_SetAttr(CompanyTerms.RowAttrs, New String(,) { _
             {"onmouseover", "ew_MouseOver(event, this);"}, _
             {"onmouseout", "ew_MouseOut(event, this);"}, _
