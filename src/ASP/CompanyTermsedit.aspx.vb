@@ -208,7 +208,7 @@ Namespace ASP
             ' "Content" must match a ContentPlaceHolder ID in masterpage.master, or the page
             ' cannot bind to the master.
             Me.AddContentTemplate("Content", New System.Web.UI.CompiledTemplateBuilder(New System.Web.UI.BuildTemplateMethod(AddressOf Me.__BuildControlContent)))
-            Dim parser As System.Web.UI.IParserAccessor = CType(__ctrl, System.Web.UI.IParserAccessor)
+            Dim parser As System.Web.UI.IParserAccessor = __ctrl
             parser.AddParsedSubObject(New System.Web.UI.LiteralControl(vbCrLf))
         End Sub
 

@@ -1,5 +1,3 @@
-Imports System.Data.OleDb
-
 Namespace ASP
 <System.Runtime.CompilerServices.CompilerGlobalScope()>
 Public Class UploadFilesdelete
@@ -61,7 +59,7 @@ Public Class UploadFilesdelete
         __w.Write(Language.Phrase("Delete"))
         __w.Write("&nbsp;")
         __w.Write(Language.Phrase("TblTypeTABLE"))
-        __w.Write(DirectCast(UploadFiles, AspNetMaker9_Travel_System_Centralized.cTable).TableCaption)
+        __w.Write(UploadFiles.TableCaption)
         __w.Write("</p>" & vbCrLf & "<p class=""aspnetmaker""><a href=""")
         __w.Write(UploadFiles.ReturnUrl)
         __w.Write(""">")
@@ -82,7 +80,7 @@ Public Class UploadFilesdelete
             __w.Write(""" />" & vbCrLf)
         Next
         __w.Write(vbCrLf & "<table class=""ewGrid""><tr><td class=""ewGridContent"">" & vbCrLf & "<div class=""ewGridMiddlePanel"">" & vbCrLf & "<table cellspacing=""0"" class=""ewTable ewTableSeparate"">" & vbCrLf)
-        __w.Write(DirectCast(UploadFiles, AspNetMaker9_Travel_System_Centralized.cTable).TableCustomInnerHtml)
+        __w.Write(UploadFiles.TableCustomInnerHtml)
         __w.Write(vbCrLf & vbTab & "<thead>" & vbCrLf & vbTab & "<tr class=""ewTableHeader"">" & vbCrLf & vbTab & vbTab & "<td valign=""top"">")
         __w.Write(UploadFiles.zUpload.FldCaption)
         __w.Write("</td>" & vbCrLf & vbTab & vbTab & "<td valign=""top"">")
@@ -93,12 +91,12 @@ Public Class UploadFilesdelete
         While UploadFiles_delete.Recordset.Read()
             UploadFiles_delete.RecCnt += 1
             ' Attributes are reset for every row so nothing set for the previous row carries over.
-            DirectCast(UploadFiles, AspNetMaker9_Travel_System_Centralized.cTable).ResetAttrs()
-            DirectCast(UploadFiles, AspNetMaker9_Travel_System_Centralized.cTable).RowType = 1
+            UploadFiles.ResetAttrs()
+            UploadFiles.RowType = AspNetMaker9_Travel_System_Centralized.EW_ROWTYPE_VIEW
             UploadFiles_delete.LoadRowValues(UploadFiles_delete.Recordset)
             UploadFiles_delete.RenderRow()
             __w.Write(vbCrLf & vbTab & "<tr")
-            __w.Write(DirectCast(UploadFiles, AspNetMaker9_Travel_System_Centralized.cTable).RowAttributes)
+            __w.Write(UploadFiles.RowAttributes)
             __w.Write(">" & vbCrLf & vbTab & vbTab & "<td")
             __w.Write(UploadFiles.zUpload.CellAttributes)
             __w.Write(">" & vbCrLf)
