@@ -7,17 +7,17 @@ Namespace ASP
 Public Class Agentsview
     Inherits Global.Agentsview
 
-    Private Shared initialized As Boolean
-    Private Shared stringResource As Object
-    Private Shared fileDependencies As Object
+    Private Shared __initialized As Boolean
+    Private Shared __stringResource As Object
+    Private Shared __fileDependencies As Object
 
     <DebuggerNonUserCode()>
     Public Sub New()
         Me.AppRelativeVirtualPath = "~/admin/Agentsview.aspx"
         ' The resource text and dependency list are Shared, so they are read only on the first
         ' construction in the application domain and reused by every later instance.
-        If Not initialized Then
-            stringResource = Me.ReadStringResource()
+        If Not __initialized Then
+            __stringResource = Me.ReadStringResource()
             ' Dim (5) declares indices 0 to 5, so six slots are filled below. Adding a file means
             ' raising the bound.
             Dim dependencies(5) As String
@@ -29,8 +29,8 @@ Public Class Agentsview
             dependencies(5) = "~/admin/Agentsview.aspx.vb"
             ' A change to any listed file invalidates this page, so the page, the menu control,
             ' the master page and their code files are all tracked.
-            fileDependencies = Me.GetWrappedFileDependencies(dependencies)
-            initialized = True
+            __fileDependencies = Me.GetWrappedFileDependencies(dependencies)
+            __initialized = True
         End If
         ' This runs on every construction, outside the one-time block. ScriptTimeout is in
         ' seconds, so 30000000 is about 347 days.
@@ -393,9 +393,9 @@ Public Class Agentsview
         MyBase.FrameworkInitialize()
         ' The resource pointer must be set before rendering, because RenderContent pulls page text
         ' from it by offset.
-        Me.SetStringResourcePointer(stringResource, 0)
+        Me.SetStringResourcePointer(__stringResource, 0)
         BuildControlTree(Me)
-        Me.AddWrappedFileDependencies(fileDependencies)
+        Me.AddWrappedFileDependencies(__fileDependencies)
     End Sub
 
     <DebuggerNonUserCode()>

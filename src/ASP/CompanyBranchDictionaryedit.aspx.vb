@@ -15,15 +15,15 @@ Namespace ASP
         ''' These three are shared by every instance. They are filled only once, on the first
         ''' construction, and reused by later requests.
         ''' </summary>
-        Private Shared initialized As Boolean
-        Private Shared stringResource As Object
-        Private Shared fileDependencies As Object
+        Private Shared __initialized As Boolean
+        Private Shared __stringResource As Object
+        Private Shared __fileDependencies As Object
 
         <DebuggerNonUserCode>
         Public Sub New()
             Me.AppRelativeVirtualPath = "~/admin/CompanyBranchDictionaryedit.aspx"
-            If Not initialized Then
-                stringResource = Me.ReadStringResource()
+            If Not __initialized Then
+                __stringResource = Me.ReadStringResource()
                 ' New String(5) gives six slots, indices 0 to 5, one for each file listed below.
                 Dim dependencies As String() = New String(5) {}
                 ' A change to any of these files (the page, the menu control, the master page or
@@ -34,8 +34,8 @@ Namespace ASP
                 dependencies(3) = "~/admin/masterpage.master"
                 dependencies(4) = "~/admin/masterpage.master.vb"
                 dependencies(5) = "~/admin/CompanyBranchDictionaryedit.aspx.vb"
-                fileDependencies = Me.GetWrappedFileDependencies(dependencies)
-                initialized = True
+                __fileDependencies = Me.GetWrappedFileDependencies(dependencies)
+                __initialized = True
             End If
             ' ScriptTimeout is in seconds, so 30,000,000 is about 347 days.
             Me.Server.ScriptTimeout = 30000000
@@ -209,9 +209,9 @@ Namespace ASP
             MyBase.FrameworkInitialize()
             ' The resource pointer is set before the control tree is built, because the render
             ' delegate reads from it.
-            Me.SetStringResourcePointer(stringResource, 0)
+            Me.SetStringResourcePointer(__stringResource, 0)
             BuildControlTree(Me)
-            Me.AddWrappedFileDependencies(fileDependencies)
+            Me.AddWrappedFileDependencies(__fileDependencies)
         End Sub
 
         <DebuggerNonUserCode>
