@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' Issue 2: sign-in, the agents list and the agent view, through the running site.
+' Sign-in, the agents list and the agent view, through the running site.
 <Collection("Site")>
 Public Class AgentsTests
     Private ReadOnly Site As SiteFixture
